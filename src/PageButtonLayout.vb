@@ -1,0 +1,23 @@
+Imports IoC = GalvaVik.Designer.Cdf
+
+''' <summary>
+''' Page button section. Its prototype is read from Page Button.xml under
+''' LayoutDefinition/Prototype, and the file name must match exactly.
+''' </summary>
+Public Class PageButtonLayout
+    Inherits BaseLayout
+
+    Public Sub New(ByVal dataLayout As DataLayout, _
+            ByVal layoutLocType As LayoutLocationType, _
+            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+
+        MyBase.New(dataLayout, layoutLocType, deviceSize)
+    End Sub
+
+    Overrides Function GetPrototype() As DataLayout
+        Dim prototypePath As String = SharedUtils.GetCombinedPath( _
+                    "LayoutDefinition", "Prototype", "Page Button.xml")
+
+        Return DataLayout.GetFromXML(prototypePath)
+    End Function
+End Class

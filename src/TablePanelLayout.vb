@@ -1,0 +1,24 @@
+Imports IoC = GalvaVik.Designer.Cdf
+
+''' <summary>
+''' Table panel section. GetPrototype reads its definition from the LayoutDefinition/Prototype
+''' folder.
+''' </summary>
+Public Class TablePanelLayout
+    Inherits BaseLayout
+
+    Public Sub New(ByVal dataLayout As DataLayout, _
+            ByVal layoutLocType As LayoutLocationType, _
+            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+
+        MyBase.New(dataLayout, layoutLocType, deviceSize)
+    End Sub
+
+    Overrides Function GetPrototype() As DataLayout
+        Dim prototypePath As String = SharedUtils.GetCombinedPath( _
+                    "LayoutDefinition", "Prototype", "Page Button.xml")
+
+        Return DataLayout.GetFromXML(prototypePath)
+    End Function
+
+End Class
