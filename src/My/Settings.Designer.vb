@@ -16,6 +16,18 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("False")> _
+        Public Property ModernFamily() As Boolean
+            Get
+                Return CType(Me("ModernFamily"), Boolean)
+            End Get
+            Set(ByVal value As Boolean)
+                Me("ModernFamily") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
