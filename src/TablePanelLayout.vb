@@ -1,8 +1,8 @@
 Imports IoC = GalvaVik.Designer.Cdf
 
 ''' <summary>
-''' Table panel section. GetPrototype reads its definition from the LayoutDefinition/Prototype
-''' folder.
+''' Table panel section. Its prototype is read from Table Panel.xml under
+''' LayoutDefinition/Prototype, and the file name must match exactly.
 ''' </summary>
 Public Class TablePanelLayout
     Inherits BaseLayout
@@ -16,7 +16,7 @@ Public Class TablePanelLayout
 
     Overrides Function GetPrototype() As DataLayout
         Dim prototypePath As String = SharedUtils.GetCombinedPath( _
-                    "LayoutDefinition", "Prototype", "Page Button.xml")
+                    "LayoutDefinition", "Prototype", "Table Panel.xml")
 
         Return DataLayout.GetFromXML(prototypePath)
     End Function
