@@ -15,6 +15,8 @@ Module Program
         Dim page As LayoutDefinition = LayoutDefinition.GetFromXML(args(0))
         For Each dl As DataLayout In page.Layout
             Dim handler As BaseLayout = dl.LayoutManager(False, BaseLayout.LayoutLocationType.PageLevel, deviceSize)
+            ' A blank panel shows its parent's tabs; a page-level section's parent is the page's root layout.
+            If dl.Type = LayoutType.BlankPanel Then handler.ParentDataLayout = New DataLayout("Root", LayoutType.RootLayout)
             Console.WriteLine("{0} ({1})", dl.Name, dl.Type)
             Console.WriteLine("  blocks in row: {0}", dl.GetNumOfBlockInRow())
             Console.WriteLine("  tabs: {0}", String.Join(" | ", handler.TabsList.ToArray()))

@@ -385,7 +385,7 @@ Public Class DataLayout
     ''' <returns></returns>
     Public Function GetNumOfBlockInRow() As Integer
         'make sure there is at least one row and one cell
-        If Row Is Nothing OrElse Row.Length = 0 OrElse Row(0).Cell Is Nothing OrElse Row.Length = 0 Then
+        If Row Is Nothing OrElse Row.Length = 0 OrElse Row(0).Cell Is Nothing OrElse Row(0).Cell.Length = 0 Then
             Return 0
         End If
 
@@ -439,8 +439,7 @@ Public Class DataLayout
         ' For all layouts except Grid Report With Multiple rows Layout enter below code
         Dim noBlock As Integer = GetNumberOfBlock()
         ' CInt rounds half to even. For example, 10 blocks / width 4 = 2.5 gives 2, and 14 / 4 =
-        ' 3.5 gives 4. A width of 0, from a first row with an empty cell array, makes the
-        ' conversion throw.
+        ' 3.5 gives 4.
         Dim noRow As Integer = CInt(noBlock / noCol)
 
         Return noRow
@@ -497,7 +496,7 @@ Public Class DataLayout
     ''' </list></remarks>
     Public Function GetNumOfBlockInRowForSection(ByVal rowSection As RowSectionType) As Integer
         'make sure there is at least one row and one cell
-        If Row Is Nothing OrElse Row.Length = 0 OrElse Row(0).Cell Is Nothing OrElse Row.Length = 0 Then
+        If Row Is Nothing OrElse Row.Length = 0 OrElse Row(0).Cell Is Nothing OrElse Row(0).Cell.Length = 0 Then
             Return 0
         End If
 

@@ -94,6 +94,12 @@ Public Class DataLayoutTests
         Assert.Equal(2, dl.GetNumOfBlockInCol(dl.Row(2)))
         Assert.Equal(3, dl.GetNumOfBlockInColForGallery(dl.Row(1)))
         Assert.Equal(0, dl.GetNumOfBlockInColForGallery())
+        ' A first row that lost all its cells has no width: both give 0.
+        For Each c As ColumnControl In dl.Row(0).Cell
+            dl.Row(0).RemoveCell(c)
+        Next
+        Assert.Equal(0, dl.GetNumOfBlockInRow())
+        Assert.Equal(0, dl.GetNumOfBlockInRowForSection(RowSectionType.Repeater))
     End Sub
 
     <Fact>
