@@ -233,8 +233,11 @@ Public Class DataLayout
 
         xmlSer = New System.Xml.Serialization.XmlSerializer(bSchema)
         tp = New System.IO.StreamReader(path)
-        dl = CType(xmlSer.Deserialize(tp), DataLayout)
-        tp.Close()
+        Try
+            dl = CType(xmlSer.Deserialize(tp), DataLayout)
+        Finally
+            tp.Close()
+        End Try
 
         Return dl
     End Function

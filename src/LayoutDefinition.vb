@@ -139,11 +139,12 @@ Imports Microsoft.VisualBasic
        ''' </summary>
        Public Function GetColumnSpanCount(ByVal layoutName As String) As Integer
            Dim colCount As Integer = 0
+           If Layout Is Nothing Then Return colCount
            For Each curLayout As DataLayout In Layout
                If curLayout.Name = layoutName Then  'found the Header Section
                    Dim rc As RowControl() = curLayout.Row()
                    If rc IsNot Nothing AndAlso rc.Length > 0 Then    ' has a row
-                       Dim numCols As Integer = rc(0).Cell.Length
+                       Dim numCols As Integer = If(rc(0).Cell Is Nothing, 0, rc(0).Cell.Length)
                        For ctr As Integer = 0 To numCols - 1
                            colCount += AttributeType.GetAttributeIntValue(rc(0).Cell(ctr).CellAttributes, "colspan", 1)
 
@@ -225,8 +226,12 @@ Imports Microsoft.VisualBasic
            Dim myFileStream As New StreamReader(path)
 
            ' Call the Deserialize method and cast to the object type.
-           Dim theLayout As LayoutDefinition = DirectCast(mySerializer.Deserialize(myFileStream), LayoutDefinition)
-           myFileStream.Close()
+           Dim theLayout As LayoutDefinition
+           Try
+               theLayout = DirectCast(mySerializer.Deserialize(myFileStream), LayoutDefinition)
+           Finally
+               myFileStream.Close()
+           End Try
            Return theLayout
        End Function
 

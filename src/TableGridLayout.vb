@@ -173,8 +173,8 @@ Public MustInherit Class TableGridLayout
                                 AndAlso (StringUtils.InvariantUCase(rowCtrl.Cell(j).Value).Contains("GEN:FIELDVALUE") _
                                 OrElse StringUtils.InvariantUCase(rowCtrl.Cell(j).Value).Contains("GEN:FIELDLABEL") _
                                 OrElse StringUtils.InvariantUCase(rowCtrl.Cell(j).Value).Contains("GEN:TABLE") _
-                                OrElse StringUtils.InvariantUCase(rowCtrl.Cell(j).Value).Contains("GEN:RECORD"))) _
-                                OrElse StringUtils.InvariantUCase(rowCtrl.Cell(j).Value).Contains("GEN:PANEL") _
+                                OrElse StringUtils.InvariantUCase(rowCtrl.Cell(j).Value).Contains("GEN:RECORD") _
+                                OrElse StringUtils.InvariantUCase(rowCtrl.Cell(j).Value).Contains("GEN:PANEL"))) _
                                 Then
 
                             If tempColumn < defaultSelectedColIndex Then

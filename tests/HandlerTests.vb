@@ -171,7 +171,7 @@ Public Class HandlerTests
         For Each grid As LayoutType In {LayoutType.TableGridRegular, LayoutType.TableGridGallery}
             Dim dl As DataLayout = Layout("g", grid, _
                 Row(RowSectionType.Header, Cell("a"), Cell("b")), _
-                Row(RowSectionType.Repeater, Cell("a"), Cell("b", "colspan", "2"), Cell("<gen:fieldvalue/>"), Cell("<GEN:Panel/>")), _
+                Row(RowSectionType.Repeater, Cell(Nothing), Cell("b", "colspan", "2"), Cell("<gen:fieldvalue/>"), Cell("<GEN:Panel/>")), _
                 Row(RowSectionType.Repeater, Cell("<GEN:Table/>")))
             Assert.Equal(3, dl.LayoutManager(False, LayoutLocationType.PageLevel, DeviceSizeEnum.Web).GetDefaultSelectedColumnIndex())
             Assert.Equal(0, Handler(grid).GetDefaultSelectedColumnIndex())

@@ -58,6 +58,9 @@ Public Class LayoutDefinitionTests
         Assert.Null(def.GetDataLayout("TableControlGrid", LayoutType.TableGridGallery))
         Assert.Null(New LayoutDefinition().GetDataLayout("TableControlGrid", LayoutType.TableGridRegular))
         Assert.Equal(0, def.GetColumnSpanCount("Footer"))
+        Assert.Equal(0, New LayoutDefinition().GetColumnSpanCount("Repeater"))
+        def.Layout(1).Row(0).Cell = Nothing
+        Assert.Equal(0, def.GetColumnSpanCount("Repeater"))
     End Sub
 
     <Fact>
