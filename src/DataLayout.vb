@@ -98,7 +98,7 @@ Public Class DataLayout
     ''' <summary>
     ''' get set the layout type (table, grid,...)
     ''' </summary>
-    <System.Xml.Serialization.XmlAttributeAttribute(), System.ComponentModel.DefaultValue(10)> _
+    <System.Xml.Serialization.XmlAttributeAttribute(), System.ComponentModel.DefaultValue(LayoutType.Panel)> _
     Public Property Type() As LayoutType
         Get
             Return typeField
@@ -726,10 +726,10 @@ Public Class DataLayout
 
         ' The copy is independent of this layout, so editing the clone's rows does not affect the
         ' source.
-        copiedDataLayoutObject.Row = RowControl.Clone(CType(Me.Row, RowControl()))
+        copiedDataLayoutObject.Row = RowControl.Clone(Me.Row)
 
         'Clones the attributes of the Datalayout objects table.
-        copiedDataLayoutObject.TableAttributes = AttributeType.Clone(CType(Me.TableAttributes, AttributeType()))
+        copiedDataLayoutObject.TableAttributes = AttributeType.Clone(Me.TableAttributes)
 
         copiedDataLayoutObject.PanelControlName = PanelControlName
 
@@ -920,7 +920,7 @@ Public Class AttributeType
             ' is returned.
             For Each attribType As AttributeType In attributes
                 'FWI-3735 : Make attribute name non case-sensitive
-                If attribType.Name.ToLower().ToLower() = name.ToLower() Then
+                If attribType.Name.ToLower() = name.ToLower() Then
                     attribType.Name = name
                     attribType.AttributeValue = value
                 End If

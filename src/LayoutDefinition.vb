@@ -101,13 +101,10 @@ Imports Microsoft.VisualBasic
 
        ''' <summary>
        ''' Deep copy by serializing to XML and parsing it back. Only members that XmlSerializer
-       ''' writes are copied. If the text cannot be parsed, the result is Nothing. The instance
-       ''' created first is replaced straight away.
+       ''' writes are copied. If the text cannot be parsed, the result is Nothing.
        ''' </summary>
        Public Function Clone() As LayoutDefinition
-           Dim newA As New LayoutDefinition()
-           newA = GetLayoutFromString(GetXMLstring)
-           Return newA
+           Return GetLayoutFromString(GetXMLstring)
        End Function
 
        Public Function GetLayoutSection(ByVal sectionName As SectionNameType) As DataLayout
