@@ -1,5 +1,3 @@
-Imports IoC = GalvaVik.Designer.Cdf
-
 ''' <summary>
 ''' Plain panel section. Its prototype is read from Panel.xml under LayoutDefinition/Prototype, and
 ''' the file name must match exactly.
@@ -9,7 +7,7 @@ Public Class PanelLayout
 
     Public Sub New(ByVal dataLayout As DataLayout, _
             ByVal layoutLocType As LayoutLocationType, _
-            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+            ByVal deviceSize As Cdf.Constants.DeviceSizeEnum)
 
         MyBase.New(dataLayout, layoutLocType, deviceSize)
     End Sub

@@ -1,5 +1,3 @@
-Imports IoC = GalvaVik.Designer.Cdf
-
 ''' <summary>
 ''' Search and filter section, loaded from Search and Filter.xml.
 ''' </summary>
@@ -8,7 +6,7 @@ Public Class SearchAndFilterLayout
 
     Public Sub New(ByVal dataLayout As DataLayout, _
             ByVal layoutLocType As LayoutLocationType, _
-            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+            ByVal deviceSize As Cdf.Constants.DeviceSizeEnum)
 
         MyBase.New(dataLayout, layoutLocType, deviceSize)
     End Sub

@@ -1,4 +1,3 @@
-Imports IoC = GalvaVik.Designer.Cdf
 Imports BaseClasses.Utils
 
 ''' <summary>
@@ -25,7 +24,7 @@ Public MustInherit Class TableGridGalleryLayout
         Select Case Me._deviceSize
             ' Only Web gets gallery classes. Mobile, Tablet and the Others row type fall through
             ' to the base attributes.
-            Case IoC.Constants.DeviceSizeEnum.Web
+            Case Cdf.Constants.DeviceSizeEnum.Web
                 Select Case rowType
                     Case RowSectionType.Header
                         ' On Web, header cells are hidden with display: none.
@@ -114,7 +113,7 @@ Public MustInherit Class TableGridGalleryLayout
             Case RowSectionType.Header
                 Dim attrs(0) As AttributeType
                 Select Case Me._deviceSize
-                    Case Is = IoC.Constants.DeviceSizeEnum.Mobile, IoC.Constants.DeviceSizeEnum.Tablet
+                    Case Is = Cdf.Constants.DeviceSizeEnum.Mobile, Cdf.Constants.DeviceSizeEnum.Tablet
                         Return MyBase.GetRowAttribute(rowType)
                     Case Else
                         attrs(0) = New AttributeType("class", "tch")
@@ -128,7 +127,7 @@ Public MustInherit Class TableGridGalleryLayout
 
     Public Sub New(ByVal dataLayout As DataLayout, _
             ByVal layoutLocType As LayoutLocationType, _
-            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+            ByVal deviceSize As Cdf.Constants.DeviceSizeEnum)
 
         MyBase.New(dataLayout, layoutLocType, deviceSize)
     End Sub
@@ -152,7 +151,7 @@ Public Class TableGridGalleryRegularLayout
 
     Public Sub New(ByVal dataLayout As DataLayout, _
             ByVal layoutLocType As LayoutLocationType, _
-            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+            ByVal deviceSize As Cdf.Constants.DeviceSizeEnum)
 
         MyBase.New(dataLayout, layoutLocType, deviceSize)
     End Sub
@@ -170,7 +169,7 @@ Public Class TableGridGalleryScrollingLayout
 
     Public Sub New(ByVal dataLayout As DataLayout, _
             ByVal layoutLocType As LayoutLocationType, _
-            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+            ByVal deviceSize As Cdf.Constants.DeviceSizeEnum)
 
         MyBase.New(dataLayout, layoutLocType, deviceSize)
     End Sub

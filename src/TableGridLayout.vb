@@ -1,4 +1,3 @@
-Imports IoC = GalvaVik.Designer.Cdf
 Imports BaseClasses.Utils
 
 ''' <summary>
@@ -25,7 +24,7 @@ Public MustInherit Class TableGridLayout
         Select Case Me._deviceSize
             ' On Web the thresholds differ by section: header cells switch at indices 4 and 5, and
             ' repeater cells at 3 and 4.
-            Case IoC.Constants.DeviceSizeEnum.Web
+            Case Cdf.Constants.DeviceSizeEnum.Web
                 Select Case rowType
                     Case RowSectionType.Header
                         ' Indices 0 to 3 get thcnb, index 4 gets thcwb with zero padding, and
@@ -74,7 +73,7 @@ Public MustInherit Class TableGridLayout
                 End Select
             ' The Mobile and Tablet branches are identical apart from the class name, so change
             ' them together.
-            Case IoC.Constants.DeviceSizeEnum.Mobile
+            Case Cdf.Constants.DeviceSizeEnum.Mobile
                 Select Case rowType
                     Case RowSectionType.Header
                         ' Every Mobile cell shares one class; only scope and alignment vary by
@@ -115,7 +114,7 @@ Public MustInherit Class TableGridLayout
                         End If
                 End Select
             ' Uses the same thresholds as Mobile, with the tabletTableCell class.
-            Case IoC.Constants.DeviceSizeEnum.Tablet
+            Case Cdf.Constants.DeviceSizeEnum.Tablet
                 Select Case rowType
                     Case RowSectionType.Header
                         Return New AttributeType() _
@@ -205,7 +204,7 @@ Public MustInherit Class TableGridLayout
                 ' attributes.
                 Dim attrs(0) As AttributeType
                 Select Case Me._deviceSize
-                    Case Is = IoC.Constants.DeviceSizeEnum.Mobile, IoC.Constants.DeviceSizeEnum.Tablet
+                    Case Is = Cdf.Constants.DeviceSizeEnum.Mobile, Cdf.Constants.DeviceSizeEnum.Tablet
                         Return MyBase.GetRowAttribute(rowType)
                     Case Else
                         attrs(0) = New AttributeType("class", "tch")
@@ -218,7 +217,7 @@ Public MustInherit Class TableGridLayout
 
     Public Sub New(ByVal dataLayout As DataLayout, _
             ByVal layoutLocType As LayoutLocationType, _
-            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+            ByVal deviceSize As Cdf.Constants.DeviceSizeEnum)
 
         MyBase.New(dataLayout, layoutLocType, deviceSize)
     End Sub
@@ -242,7 +241,7 @@ Public Class TableGridRegularLayout
 
     Public Sub New(ByVal dataLayout As DataLayout, _
             ByVal layoutLocType As LayoutLocationType, _
-            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+            ByVal deviceSize As Cdf.Constants.DeviceSizeEnum)
 
         MyBase.New(dataLayout, layoutLocType, deviceSize)
     End Sub
@@ -261,7 +260,7 @@ Public Class TableGridScrollingLayout
 
     Public Sub New(ByVal dataLayout As DataLayout, _
             ByVal layoutLocType As LayoutLocationType, _
-            ByVal deviceSize As IoC.Constants.DeviceSizeEnum)
+            ByVal deviceSize As Cdf.Constants.DeviceSizeEnum)
 
         MyBase.New(dataLayout, layoutLocType, deviceSize)
     End Sub
