@@ -33,7 +33,7 @@ Public Class DataLayout
 
 
     ''' <summary>
-    '''Reode of Prolog 
+    ''' Row of Prolog
     ''' </summary>
     Public Property Prolog() As DataType
         Get
@@ -372,13 +372,13 @@ Public Class DataLayout
     ''' <param name="rows"></param>
     Public Sub AddRows(ByVal rows() As RowControl)
         'adds the new row to the layout
-        Dim rowAraayList As New ArrayList
-        If Not Me.Row Is Nothing Then rowAraayList.AddRange(Me.Row)
+        Dim rowArrayList As New ArrayList
+        If Not Me.Row Is Nothing Then rowArrayList.AddRange(Me.Row)
 
         ' rows must not be Nothing, because ArrayList.AddRange throws ArgumentNullException for
         ' it.
-        rowAraayList.AddRange(rows)
-        Me.Row = CType(rowAraayList.ToArray(GetType(RowControl)), RowControl())
+        rowArrayList.AddRange(rows)
+        Me.Row = CType(rowArrayList.ToArray(GetType(RowControl)), RowControl())
     End Sub
 
     ''' <summary>
@@ -395,7 +395,7 @@ Public Class DataLayout
         Dim noCol As Integer = 0
         Dim dataCtrlCol As ColumnControl
 
-        'computer the sum of all the column Span.
+        'compute the sum of all the column Span.
         ' Sum of Colspans => Each RowSection of a Row should have the same Colspan, otherwise you have got wrong layout
         ' For more details see the Documentation for GetNumberOfBlock()
         For Each dataCtrlCol In Row(0).Cell
@@ -435,7 +435,7 @@ Public Class DataLayout
             Next
             Return total
             '********************************************************************************
-            ' END - Special code for multiple10-rowgrid view , To find out NumOfBlockInRow
+            ' END - Special code for multiple-row grid view , To find out NumOfBlockInRow
             '********************************************************************************
         End If
 
@@ -506,7 +506,7 @@ Public Class DataLayout
         Dim noCol As Integer = 0
         Dim dataCtrlCol As ColumnControl
 
-        'computer the sum of all the column Span.
+        'compute the sum of all the column Span.
         For Each dataCtrlCol In Row(0).Cell
             ' This is the width of the first row, whatever its section. Gallery types replace it
             ' below.
@@ -514,7 +514,7 @@ Public Class DataLayout
         Next
 
         'Get the col span of all the cells in the section for this row - for special cases like Grid Report With Multiple rows
-        'ASSUMPTION -> Irrespective of the number of columns, the number of columns of a grid view (With Multiple10-rows) will be same for all the rows
+        'ASSUMPTION -> Irrespective of the number of columns, the number of columns of a grid view (With Multiple rows) will be same for all the rows
         If (Type = LayoutType.TableGridGallery OrElse Type = LayoutType.TableGridGalleryWithScrolling) Then
 
             ' If no row has the requested section, the width stays 0. Both counts are then 0, and
@@ -721,7 +721,7 @@ Public Class DataLayout
         'Copied DataLayoutObject
         Dim copiedDataLayoutObject As DataLayout
 
-        'Creata a copy of the DataLayout object
+        'Create a copy of the DataLayout object
         copiedDataLayoutObject = New DataLayout()
 
         ' The copy is independent of this layout, so editing the clone's rows does not affect the
@@ -1086,7 +1086,7 @@ Public Class ColumnControl
     ''' <summary>
     ''' Clone the current ColumnControl object and returns a copy of the object.
     ''' </summary>
-    ''' <returns>A Copied ColumnContro LObject</returns>
+    ''' <returns>A copied ColumnControl object</returns>
     ''' <remarks></remarks>
     Public Function Clone() As ColumnControl
 
@@ -1109,7 +1109,7 @@ Public Class ColumnControl
     ''' <returns>An collection of columnControl objects </returns>
     Public Shared Function Clone(ByVal colCtrl() As ColumnControl) As ColumnControl()
 
-        'If no column controls passed, notin gto copy so returning the empty ColumnControl array.
+        'If no column controls passed, nothing to copy so returning the empty ColumnControl array.
         If (colCtrl Is Nothing OrElse colCtrl.Length = 0) Then
             ' Always returns an array, never Nothing. Every element of a non-empty input must be
             ' non-null.

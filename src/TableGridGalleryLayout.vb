@@ -20,7 +20,7 @@ Public MustInherit Class TableGridGalleryLayout
 
     Public Overrides Function GetCellAttribute(ByVal colIndex As Integer, _
             ByVal rowType As RowSectionType) As AttributeType()
-        'return @other attributes according to the device size
+        'return other attributes according to the device size
         Select Case Me._deviceSize
             ' Only Web gets gallery classes. Mobile, Tablet and the Others row type fall through
             ' to the base attributes.

@@ -20,7 +20,7 @@ Public MustInherit Class TableGridLayout
 
     Public Overrides Function GetCellAttribute(ByVal colIndex As Integer, _
             ByVal rowType As RowSectionType) As AttributeType()
-        'return @other attributes according to the device size
+        'return other attributes according to the device size
         Select Case Me._deviceSize
             ' On Web the thresholds differ by section: header cells switch at indices 4 and 5, and
             ' repeater cells at 3 and 4.
