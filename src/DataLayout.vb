@@ -228,10 +228,9 @@ Public Class DataLayout
     Public Shared Function GetFromXML(ByVal path As String) As DataLayout
         Dim tp As System.IO.TextReader
         Dim dl As DataLayout
-        Dim bSchema As Type = GetType(DataLayout)
         Dim xmlSer As System.Xml.Serialization.XmlSerializer
 
-        xmlSer = New System.Xml.Serialization.XmlSerializer(bSchema)
+        xmlSer = New System.Xml.Serialization.XmlSerializer(GetType(DataLayout))
         tp = New System.IO.StreamReader(path)
         Try
             dl = CType(xmlSer.Deserialize(tp), DataLayout)
@@ -250,10 +249,9 @@ Public Class DataLayout
     Public Function GetXMLString() As String
         Dim xml As String
         Dim sw As System.IO.StringWriter
-        Dim bSchema As Type = GetType(DataLayout)
         Dim xmlSer As System.Xml.Serialization.XmlSerializer
 
-        xmlSer = New System.Xml.Serialization.XmlSerializer(bSchema)
+        xmlSer = New System.Xml.Serialization.XmlSerializer(GetType(DataLayout))
         sw = New System.IO.StringWriter
         ' StringWriter reports UTF-16, so the XML declaration in this string names utf-16.
         xmlSer.Serialize(sw, Me)
@@ -702,10 +700,9 @@ Public Class DataLayout
     Public Shared Function GetFromString(ByVal str As String) As DataLayout
         Dim tp As System.IO.TextReader
         Dim dl As DataLayout
-        Dim bSchema As Type = GetType(DataLayout)
         Dim xmlSer As System.Xml.Serialization.XmlSerializer
 
-        xmlSer = New System.Xml.Serialization.XmlSerializer(bSchema)
+        xmlSer = New System.Xml.Serialization.XmlSerializer(GetType(DataLayout))
         tp = New System.IO.StringReader(str)
         dl = CType(xmlSer.Deserialize(tp), DataLayout)
         tp.Close()
@@ -875,10 +872,9 @@ Public Class AttributeType
     Public Shared Function GetFromString(ByVal str As String) As AttributeType
         Dim tp As System.IO.TextReader
         Dim dl As AttributeType
-        Dim bSchema As Type = GetType(AttributeType)
         Dim xmlSer As System.Xml.Serialization.XmlSerializer
 
-        xmlSer = New System.Xml.Serialization.XmlSerializer(bSchema)
+        xmlSer = New System.Xml.Serialization.XmlSerializer(GetType(AttributeType))
         tp = New System.IO.StringReader(str)
         dl = CType(xmlSer.Deserialize(tp), AttributeType)
         tp.Close()
@@ -889,10 +885,9 @@ Public Class AttributeType
     Public Function GetXMLstring() As String
         Dim xml As String
         Dim sw As System.IO.StringWriter
-        Dim bSchema As Type = GetType(AttributeType)
         Dim xmlSer As System.Xml.Serialization.XmlSerializer
 
-        xmlSer = New System.Xml.Serialization.XmlSerializer(bSchema)
+        xmlSer = New System.Xml.Serialization.XmlSerializer(GetType(AttributeType))
         sw = New System.IO.StringWriter
         xmlSer.Serialize(sw, Me)
         xml = sw.ToString()
@@ -1132,10 +1127,9 @@ Public Class ColumnControl
     Public Shared Function GetFromString(ByVal str As String) As ColumnControl
         Dim tp As System.IO.TextReader
         Dim dl As ColumnControl
-        Dim bSchema As Type = GetType(ColumnControl)
         Dim xmlSer As System.Xml.Serialization.XmlSerializer
 
-        xmlSer = New System.Xml.Serialization.XmlSerializer(bSchema)
+        xmlSer = New System.Xml.Serialization.XmlSerializer(GetType(ColumnControl))
         tp = New System.IO.StringReader(str)
         dl = CType(xmlSer.Deserialize(tp), ColumnControl)
         tp.Close()
@@ -1146,10 +1140,9 @@ Public Class ColumnControl
     Public Function GetXMLstring() As String
         Dim xml As String
         Dim sw As System.IO.StringWriter
-        Dim bSchema As Type = GetType(ColumnControl)
         Dim xmlSer As System.Xml.Serialization.XmlSerializer
 
-        xmlSer = New System.Xml.Serialization.XmlSerializer(bSchema)
+        xmlSer = New System.Xml.Serialization.XmlSerializer(GetType(ColumnControl))
         sw = New System.IO.StringWriter
         xmlSer.Serialize(sw, Me)
         xml = sw.ToString()

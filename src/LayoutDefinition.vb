@@ -87,9 +87,8 @@ Imports Microsoft.VisualBasic
        End Property
 
        Public Function GetXMLstring() As String
-           Dim theType As Type = GetType(LayoutDefinition)
            ' Writing through a StringWriter makes the XML declaration say utf-16.
-           Dim theSerializer As New XmlSerializer(theType)
+           Dim theSerializer As New XmlSerializer(GetType(LayoutDefinition))
            Dim theTextWriter As New StringWriter()
 
            'Serialize this instance into xml.
